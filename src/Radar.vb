@@ -591,7 +591,7 @@ Public Class Radar
                         ' left edge of the 110-wide armour background.
                         e.Graphics.DrawRectangle((141 + (armor / 1.666666666666667) + ((lung - (armor / 1.666666666666667)) / (lung / 11 * CoefWidth))) * CoefWidth, Game.Resolution.Height - (49 * CoefHeight), armor * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     ElseIf Player.Character.Armor > 100 Then
-                        e.Graphics.DrawRectangle(Game.Resolution.Width - (1159 * CoefWidth), Game.Resolution.Height - (49 * CoefHeight), 55 * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
+                        e.Graphics.DrawRectangle(Game.Resolution.Width - (1159 * CoefWidth), Game.Resolution.Height - (49 * CoefHeight), 110 * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     End If
                 End If
             Else

@@ -8,6 +8,7 @@ Public Class RadarTests
 
     Dim player As Player
     Dim ped As Ped
+    ReadOnly background As Integer = Color.DarkSlateGray.ToArgb()
 
     ' A fresh game at 1366 × 768 and 25 FPS, the player alive and in control with health 100,
     ' unarmed on foot, in a game folder of its own whose scripts folder holds the build's files,
@@ -42,6 +43,11 @@ Public Class RadarTests
         Next
     End Sub
 
+    ' The colour of the last frame at a point of the bars' row.
+    Private Function Bar(radar As VRadar.Radar, x As Integer) As Integer
+        Return radar.Frame.GetPixel(x, 719).ToArgb()
+    End Function
+
     <Fact>
     Public Sub OptionsMenuSavesTheChoiceThatANewRadarReadsBack()
         Dim radar = NewGame()
@@ -56,6 +62,33 @@ Public Class RadarTests
         ' Up from the first item wraps to the last one, Player Fall.
         Press(radar, Keys.F5, Keys.Return, Keys.Up, Keys.Return)
         Assert.Contains("PlayerFall=False", IniText())
+    End Sub
+
+    <Fact>
+    Public Sub HudBarsShowHealthArmourAndChargeWhileThePlayerIsInControl()
+        Dim radar = NewGame("[SETTINGS]" & vbLf & "SpecialAbility=False")
+        ped.Armor = 150
+        radar.RunFrame()
+        Dim green = Color.FromArgb(84, 126, 90).ToArgb(), blue = Color.FromArgb(53, 149, 200).ToArgb()
+        Assert.Equal(green, Bar(radar, 60))
+        ' Armour above 100 fills the whole 110-wide slot.
+        Assert.Equal(blue, Bar(radar, 160))
+        Assert.Equal(blue, Bar(radar, 255))
+        ped.Health = 20
+        radar.RunFrame()
+        Assert.Equal(Color.FromArgb(179, 0, 4).ToArgb(), Bar(radar, 45))
+
+        radar = NewGame()
+        radar.RunFrame()
+        Assert.Equal(green, Bar(radar, 60))
+        Assert.Equal(Color.FromArgb(212, 184, 74).ToArgb(), Bar(radar, 233))
+        player.CanControlCharacter = False
+        radar.RunFrame()
+        Assert.Equal(background, Bar(radar, 60))
+        player.CanControlCharacter = True
+        ped.isAlive = False
+        radar.RunFrame()
+        Assert.Equal(background, Bar(radar, 60))
     End Sub
 
 End Class
