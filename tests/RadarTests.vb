@@ -43,9 +43,26 @@ Public Class RadarTests
         Next
     End Sub
 
+    Private Sub RunFrames(radar As VRadar.Radar, count As Integer)
+        For i = 1 To count
+            radar.RunFrame()
+        Next
+    End Sub
+
     ' The colour of the last frame at a point of the bars' row.
     Private Function Bar(radar As VRadar.Radar, x As Integer) As Integer
         Return radar.Frame.GetPixel(x, 719).ToArgb()
+    End Function
+
+    ' The five star slots, right to left: W a white star, G a grey one, . an empty slot, and a
+    ' space where no slot is drawn.
+    Private Function Stars(radar As VRadar.Radar) As String
+        Dim row = ""
+        For slot = 0 To 4
+            Dim colour = radar.Frame.GetPixel(1366 - 67 - 20 * slot + 10, 42).ToArgb()
+            row &= If(colour = Color.White.ToArgb(), "W", If(colour = Color.FromArgb(128, 128, 128).ToArgb(), "G", If(colour = background, " ", ".")))
+        Next
+        Return row
     End Function
 
     <Fact>
@@ -89,6 +106,111 @@ Public Class RadarTests
         ped.isAlive = False
         radar.RunFrame()
         Assert.Equal(background, Bar(radar, 60))
+    End Sub
+
+    <Fact>
+    Public Sub WantedLevelsShowAsFiveStarsThatBlinkWhileGreyedOut()
+        Dim radar = NewGame()
+        radar.RunFrame()
+        Assert.Equal("     ", Stars(radar))
+        player.WantedLevel = 4
+        radar.RunFrame()
+        Assert.Equal("WWW..", Stars(radar))
+        player.WantedLevel = 6
+        radar.RunFrame()
+        Assert.Equal("WWWWW", Stars(radar))
+
+        player.WantedLevel = 2
+        player.HasGreyedOutStars = True
+        Dim seen As New List(Of String)
+        For i = 1 To 30
+            radar.RunFrame()
+            seen.Add(Stars(radar))
+        Next
+        Assert.Contains("WW...", seen)
+        Assert.Contains("GG...", seen)
+    End Sub
+
+    <Fact>
+    Public Sub AbilityKeySlowsTimeUntilTheChargeRunsOutThePlayerDiesOrTheKeyComesAgain()
+        Dim radar = NewGame()
+        Press(radar, Keys.T)
+        radar.RunFrame()
+        Assert.Equal(0.4F, Game.TimeScale)
+        RunFrames(radar, 300)
+        Assert.Equal(1.0F, Game.TimeScale)
+
+        radar = NewGame()
+        Press(radar, Keys.T)
+        radar.RunFrame()
+        Press(radar, Keys.T)
+        radar.RunFrame()
+        Assert.Equal(1.0F, Game.TimeScale)
+
+        radar = NewGame()
+        Press(radar, Keys.T)
+        radar.RunFrame()
+        ped.isAlive = False
+        radar.RunFrame()
+        Assert.Equal(1.0F, Game.TimeScale)
+        ped.isAlive = True
+        radar.RunFrame()
+        Assert.Equal(1.0F, Game.TimeScale)
+    End Sub
+
+    <Fact>
+    Public Sub SteeringAssistTurnsAMovingVehicleOnItsWheelsTowardsTheHeldKey()
+        For Each turn In {GameKey.VehicleTurnLeft, GameKey.VehicleTurnRight}
+            Dim radar = NewGame()
+            Dim car As New Vehicle With {.isOnAllWheels = True, .Speed = 10}
+            ped.CurrentVehicle = car
+            Press(radar, Keys.T)
+            Game.HeldKeys.Add(turn)
+            For i = 1 To 3
+                Dim before = car.Rotation.Z
+                radar.RunFrame()
+                Assert.Equal(If(turn = GameKey.VehicleTurnLeft, 1, -1), Math.Sign(car.Rotation.Z - before))
+            Next
+            car.isOnAllWheels = False
+            Dim airborne = car.Rotation.Z
+            radar.RunFrame()
+            Assert.Equal(airborne, car.Rotation.Z)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AttackKeyMakesAnUnarmedPlayerOnFootFallInTheAir()
+        Dim radar = NewGame()
+        Press(radar, Keys.LButton)
+        Assert.Equal(0, ped.RagdollTime)
+        ped.isInAir = True
+        ped.Weapons.Current = Weapon.Pistol
+        Press(radar, Keys.LButton)
+        Assert.Equal(0, ped.RagdollTime)
+        ped.Weapons.Current = Weapon.Unarmed
+        ped.CurrentVehicle = New Vehicle()
+        Press(radar, Keys.LButton)
+        Assert.Equal(0, ped.RagdollTime)
+        ped.CurrentVehicle = Nothing
+        Press(radar, Keys.LButton)
+        Assert.Equal(2000, ped.RagdollTime)
+        Assert.Equal(New Vector3(0, -0.3F, 0), ped.Force)
+
+        radar = NewGame("[SETTINGS]" & vbLf & "PlayerFall=False")
+        ped.isInAir = True
+        Press(radar, Keys.LButton)
+        Assert.Equal(0, ped.RagdollTime)
+    End Sub
+
+    <Fact>
+    Public Sub AbilityKeyNamedInTheIniReplacesTheDefault()
+        Dim radar = NewGame("[KEYS]" & vbLf & "UseAbility=Y")
+        Press(radar, Keys.T)
+        radar.RunFrame()
+        Assert.Equal(1.0F, Game.TimeScale)
+        Press(radar, Keys.Y)
+        radar.RunFrame()
+        Assert.Equal(0.4F, Game.TimeScale)
     End Sub
 
 End Class
