@@ -32,6 +32,7 @@ Public Class Script
             RaiseEvent Tick(Me, EventArgs.Empty)
         End If
         Timer.TickDue()
+        _Frame?.Dispose()
         _Frame = New Bitmap(Game.Resolution.Width, Game.Resolution.Height)
         Using g As New Graphics(_Frame)
             RaiseEvent PerFrameDrawing(Me, New GraphicsEventArgs(g))
