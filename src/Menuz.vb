@@ -54,24 +54,26 @@ Public Class Menuz
         If Not bMenuON Then Return
 
         Dim y As Single = 100
-        graphics.DrawRectangle(170, y, 280, 30, Color.FromArgb(220, 20, 20, 20))
-        graphics.DrawText(title, 40, y - 10, Color.White)
+        DrawLine(graphics, y, title, Color.FromArgb(220, 20, 20, 20), Color.White)
 
         For i = 0 To items.Count - 1
             y += 30
             If i = index Then
-                graphics.DrawRectangle(170, y, 280, 30, Color.FromArgb(220, 230, 230, 230))
-                graphics.DrawText(items(i).Text & items(i).Additional, 40, y - 10, Color.Black)
+                DrawLine(graphics, y, items(i).Text & items(i).Additional, Color.FromArgb(220, 230, 230, 230), Color.Black)
                 If items(i).Description <> "" Then
                     y += 30
-                    graphics.DrawRectangle(170, y, 280, 30, Color.FromArgb(180, 0, 0, 0))
-                    graphics.DrawText(items(i).Description, 40, y - 10, Color.White)
+                    DrawLine(graphics, y, items(i).Description, Color.FromArgb(180, 0, 0, 0), Color.White)
                 End If
             Else
-                graphics.DrawRectangle(170, y, 280, 30, Color.FromArgb(180, 0, 0, 0))
-                graphics.DrawText(items(i).Text & items(i).Additional, 40, y - 10, Color.White)
+                DrawLine(graphics, y, items(i).Text & items(i).Additional, Color.FromArgb(180, 0, 0, 0), Color.White)
             End If
         Next
+    End Sub
+
+    ' One line of the menu: its text on a band 30 high centred at y.
+    Private Sub DrawLine(graphics As GTA.Graphics, y As Single, text As String, band As Color, colour As Color)
+        graphics.DrawRectangle(170, y, 280, 30, band)
+        graphics.DrawText(text, 40, y - 10, colour)
     End Sub
 
 End Class
