@@ -387,14 +387,14 @@ Public Class Radar
                             ElseIf Not Game.isGameKeyPressed(GameKey.VehicleTurnLeft) And Not Game.isGameKeyPressed(GameKey.VehicleTurnRight) Then
 
                                 ' With no turn key held, the current step is still applied, then
-                                ' CurvL shifts by 0.3 against its sign.
+                                ' CurvL moves 0.3 towards zero and stops there.
                                 Player.Character.CurrentVehicle.Rotation += New Vector3(0, 0, CurvL)
 
                                 If CurvL < 0 Then
-                                    CurvL += 0.3
+                                    CurvL = Math.Min(CurvL + 0.3, 0)
                                 End If
                                 If CurvL > 0 Then
-                                    CurvL -= 0.3
+                                    CurvL = Math.Max(CurvL - 0.3, 0)
                                 End If
 
                             End If

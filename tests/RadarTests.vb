@@ -175,6 +175,13 @@ Public Class RadarTests
             Dim airborne = car.Rotation.Z
             radar.RunFrame()
             Assert.Equal(airborne, car.Rotation.Z)
+            ' Once the key is let go, the turn eases off and stops.
+            car.isOnAllWheels = True
+            Game.HeldKeys.Remove(turn)
+            RunFrames(radar, 5)
+            Dim settled = car.Rotation.Z
+            radar.RunFrame()
+            Assert.Equal(settled, car.Rotation.Z)
         Next
     End Sub
 
