@@ -34,7 +34,6 @@ Public Class Ped
     ' What ForceRagdoll and ApplyForce were given last.
     Public ReadOnly Property RagdollTime As Integer
     Public ReadOnly Property Force As Vector3
-    Public ReadOnly Property ForceRotation As Vector3
 
     Public ReadOnly Property isInVehicle As Boolean
         Get
@@ -48,7 +47,6 @@ Public Class Ped
 
     Public Sub ApplyForce(direction As Vector3, rotation As Vector3)
         _Force = direction
-        _ForceRotation = rotation
     End Sub
 End Class
 
