@@ -9,9 +9,9 @@ Public Class Radar
 
     'Enable/Disable
     Dim SAbility As Boolean
-    Dim a As Boolean = True
+    Dim showHud As Boolean = True
     Dim SAEnabled As Boolean
-    Dim ns As Boolean = True
+    Dim normalSpeed As Boolean = True
     Dim fall As Boolean = True
     Dim d As Boolean = False
     Dim d1 As Boolean = False
@@ -326,16 +326,16 @@ Public Class Radar
         If Player.Character.isAlive Then
             If Player.CanControlCharacter Then
 
-                a = True
+                showHud = True
 
             Else
 
-                a = False
+                showHud = False
 
             End If
         Else
 
-            a = False
+            showHud = False
 
         End If
 
@@ -350,9 +350,9 @@ Public Class Radar
                 If cabil > 0 Then
 
                     Game.TimeScale = 0.4F
-                    ' ns records that this script changed TimeScale. Speed is set back to 1.0 only
-                    ' once, so it is not forced on every tick.
-                    ns = False
+                    ' normalSpeed = False records that this script changed TimeScale. Speed is set
+                    ' back to 1.0 only once, so it is not forced on every tick.
+                    normalSpeed = False
                     cabil -= 0.35
 
                     ' The full-screen tint fades in by 5 per tick up to 50, and fades out by 5 per
@@ -405,9 +405,9 @@ Public Class Radar
 
                     ' When the charge runs out, normal speed is restored and SAbility is cleared,
                     ' so later ticks recharge. The key must be pressed again to reuse the ability.
-                    If ns = False Then
+                    If normalSpeed = False Then
                         Game.TimeScale = 1.0F
-                        ns = True
+                        normalSpeed = True
                     End If
 
                     SAbility = False
@@ -419,9 +419,9 @@ Public Class Radar
                 End If
             Else
 
-                If ns = False Then
+                If normalSpeed = False Then
                     Game.TimeScale = 1.0F
-                    ns = True
+                    normalSpeed = True
                 End If
 
                 If cabil < 100 Then
@@ -437,16 +437,16 @@ Public Class Radar
 
             ' On death, normal speed is restored, recharging continues, the HUD is hidden, the
             ' ability is cancelled and TimePass is reset.
-            If ns = False Then
+            If normalSpeed = False Then
                 Game.TimeScale = 1.0F
-                ns = True
+                normalSpeed = True
             End If
 
             If cabil < 100 Then
                 cabil += 0.2
             End If
 
-            a = False
+            showHud = False
             SAbility = False
             If Alpha > 0 Then
                 Alpha -= 5
@@ -539,9 +539,9 @@ Public Class Radar
     End Sub
     Private Sub DisplayRadar_PerFrameDrawing(ByVal sender As Object, ByVal e As GTA.GraphicsEventArgs) Handles MyBase.PerFrameDrawing
 
-        ' a is True only while the player is alive and can control the character. Otherwise
+        ' showHud is True only while the player is alive and can control the character. Otherwise
         ' nothing in this handler is drawn.
-        If a Then
+        If showHud Then
             If Player.Character.isInVehicle Then
                 ' DrawRectangle is centre-based, so half the resolution with full width and height
                 ' covers the whole screen. The tint colour differs on foot and in a vehicle. Alpha
