@@ -23,10 +23,10 @@ Public Class Radar
 
     'Options
     Dim vita As Double
-    Dim armor As Double
+    Dim armorWidth As Double
     Dim lung As Double
     Dim lung2 As Double
-    Dim cabil As Double
+    Dim charge As Double
     Dim abil As Double
     Dim CoefWidth As Double
     Dim CoefHeight As Double
@@ -118,7 +118,7 @@ Public Class Radar
         Alpha3 = 0
         CurvL = 0
         ' The charge starts full and stays roughly between 0 and 100.
-        cabil = 100
+        charge = 100
 
     End Sub
 
@@ -312,14 +312,14 @@ Public Class Radar
         If SAEnabled = False Then
 
             vita = Player.Character.Health * 1.1
-            armor = Player.Character.Armor * 1.1
-            abil = cabil * 0.55
+            armorWidth = Player.Character.Armor * 1.1
+            abil = charge * 0.55
 
         Else
 
             vita = Player.Character.Health * 1.05
-            armor = Player.Character.Armor * 0.55
-            abil = cabil * 0.55
+            armorWidth = Player.Character.Armor * 0.55
+            abil = charge * 0.55
 
         End If
 
@@ -342,18 +342,18 @@ Public Class Radar
 
         ' While the ability is active and charge remains, time runs at 0.4 and charge drains 0.35
         ' per tick. A full 100 lasts about 286 ticks, and refilling from empty at 0.2 per tick
-        ' takes 500. Each check comes before its step, so cabil can end slightly below 0 or above
+        ' takes 500. Each check comes before its step, so charge can end slightly below 0 or above
         ' 100.
         If Player.Character.isAlive Then
             If SAbility Then
 
-                If cabil > 0 Then
+                If charge > 0 Then
 
                     Game.TimeScale = 0.4F
                     ' normalSpeed = False records that this script changed TimeScale. Speed is set
                     ' back to 1.0 only once, so it is not forced on every tick.
                     normalSpeed = False
-                    cabil -= 0.35
+                    charge -= 0.35
 
                     ' The full-screen tint fades in by 5 per tick up to 50, and fades out by 5 per
                     ' tick in the other branches.
@@ -424,8 +424,8 @@ Public Class Radar
                     normalSpeed = True
                 End If
 
-                If cabil < 100 Then
-                    cabil += 0.2
+                If charge < 100 Then
+                    charge += 0.2
                 End If
 
                 If Alpha > 0 Then
@@ -442,8 +442,8 @@ Public Class Radar
                 normalSpeed = True
             End If
 
-            If cabil < 100 Then
-                cabil += 0.2
+            If charge < 100 Then
+                charge += 0.2
             End If
 
             showHud = False
@@ -587,9 +587,9 @@ Public Class Radar
 
                 If Player.Character.Armor > 1 Then
                     If Player.Character.Armor <= 100 Then
-                        ' The centre is about 152 + 0.495 × armor on the 1366 layout, which is the
-                        ' left edge of the 110-wide armour background.
-                        e.Graphics.DrawRectangle((141 + (armor / 1.666666666666667) + ((lung - (armor / 1.666666666666667)) / (lung / 11 * CoefWidth))) * CoefWidth, Game.Resolution.Height - (49 * CoefHeight), armor * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
+                        ' The centre is about 152 + 0.495 × armorWidth on the 1366 layout, which is
+                        ' the left edge of the 110-wide armour background.
+                        e.Graphics.DrawRectangle((141 + (armorWidth / 1.666666666666667) + ((lung - (armorWidth / 1.666666666666667)) / (lung / 11 * CoefWidth))) * CoefWidth, Game.Resolution.Height - (49 * CoefHeight), armorWidth * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     ElseIf Player.Character.Armor > 100 Then
                         e.Graphics.DrawRectangle(Game.Resolution.Width - (1159 * CoefWidth), Game.Resolution.Height - (49 * CoefHeight), 110 * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     End If
@@ -615,9 +615,9 @@ Public Class Radar
 
                 If Player.Character.Armor > 1 Then
                     If Player.Character.Armor <= 100 Then
-                        ' The centre is 148 + armor / 2.037, about half the bar width past 148, so
-                        ' the bar grows rightward from the left edge of the 55-wide armour slot.
-                        e.Graphics.DrawRectangle((148 + (armor / 2.037037037037037)) * CoefWidth, Game.Resolution.Height - (49 * CoefHeight), armor * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
+                        ' The centre is 148 + armorWidth / 2.037, about half the bar width past 148,
+                        ' so the bar grows rightward from the left edge of the 55-wide armour slot.
+                        e.Graphics.DrawRectangle((148 + (armorWidth / 2.037037037037037)) * CoefWidth, Game.Resolution.Height - (49 * CoefHeight), armorWidth * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     ElseIf Player.Character.Armor > 100 Then
                         e.Graphics.DrawRectangle(Game.Resolution.Width - (1191 * CoefWidth), Game.Resolution.Height - (49 * CoefHeight), 55 * CoefWidth, 8 * CoefHeight, System.Drawing.Color.FromArgb(255, 53, 149, 200))
                     End If
