@@ -2,7 +2,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Each job of the real Radar, driven as the host drives it: game state, keys and frame steps.
+''' Each feature of the real Radar, driven as the host drives it: game state, keys and frame steps.
 ''' </summary>
 Public Class RadarTests
 
