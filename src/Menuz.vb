@@ -9,7 +9,6 @@ Public Class Menuz
     Public index As Integer
 
     Dim title As String
-    Dim player As Player
     Dim items As New List(Of Item)
 
     Private Class Item
@@ -20,7 +19,6 @@ Public Class Menuz
 
     Sub New(title As String, player As Player)
         Me.title = title
-        Me.player = player
     End Sub
 
     ' The name identifies the item to the caller; the text and the additional value are shown.
